@@ -10,6 +10,11 @@ Imports Xunit
 ''' </summary>
 Public Class GM2GeoJSON2GMTests
 
+    Public Sub New()
+        ' A decimal comma culture, so that numbers are shown to be written and read with a dot.
+        Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("de-DE")
+    End Sub
+
     Private Shared Function PointAt(ByVal X As Double, ByVal Y As Double, Optional ByVal Z As Double = 0) As OrientedPointGeometry
         Return New OrientedPointGeometry With {.Origin = New Point With {.X = X, .Y = Y, .Z = Z}}
     End Function
@@ -70,6 +75,8 @@ Public Class GM2GeoJSON2GMTests
         Dim stored As Object = Blob(PointAt(1.23456, 2.5, 7))
         Assert.Equal("{""type"":""Point"",""coordinates"":[1.235,2.500]}", Compact(GM2GeoJSON2GM.Geometry2GeojsonObject(stored)))
         Assert.Equal("{""type"":""Point"",""coordinates"":[1.2,2.5,7.0]}", Compact(GM2GeoJSON2GM.Geometry2GeojsonObject(stored, 1, True)))
+        Assert.Equal("{""type"":""Polygon"",""coordinates"":[[[0,0],[1,0],[0,0]]]}",
+                     Compact(GM2GeoJSON2GM.Geometry2GeojsonObject(Blob(New BoundaryGeometry With {.Exterior = Ring(0, 0, 1, 0, 0, 0)}), 0)))
     End Sub
 
     <Fact>
@@ -102,6 +109,10 @@ Public Class GM2GeoJSON2GMTests
         Dim point = Assert.IsType(Of OrientedPointGeometry)(GM2GeoJSON2GM.GeojsonObject2Geometry(
             "{""type"":""Feature"",""geometry"":{""type"":""Point"",""coordinates"":[5,6.5,7]},""properties"":{""Name"":""x""}}"))
         Assert.Equal({5.0, 6.5, 7.0}, {point.Origin.X, point.Origin.Y, point.Origin.Z})
+
+        Dim line = Assert.IsType(Of PolylineGeometry)(GM2GeoJSON2GM.GeojsonObject2Geometry(
+            "{" & vbLf & "  ""type"": ""LineString""," & vbLf & "  ""coordinates"": [" & vbLf & "    [1, 2]," & vbLf & "    [3, 4]" & vbLf & "  ]" & vbLf & "}"))
+        Assert.Equal({3.0, 4.0}, {line.Points(2).X, line.Points(2).Y})
     End Sub
 
     <Fact>
@@ -127,15 +138,15 @@ Public Class GM2GeoJSON2GMTests
     <Fact>
     Public Sub Properties_TakeEachFieldTypeAndNull_AndEscapeText()
         Dim rs As New Recordset
-        Dim types() As Integer = {1, 3, 7, 8, 10, 11, 12, 13, 32}
+        Dim types() As Integer = {1, 3, 7, 8, 10, 11, 12, 15, 32}
         For Each fieldType As Integer In types
             rs.AddField("f" & fieldType, fieldType)
         Next
-        rs.AddRecord(True, 5S, 2.5, #3/1/2024#, "a\b""c", New Byte() {1}, "memo", "{0A1B}", Blob(PointAt(0, 0)))
+        rs.AddRecord(True, 5S, 2.5, #3/1/2024#, "a\b""c", New Byte() {1}, "memo" & vbCrLf & "line", "{0A1B}", Blob(PointAt(0, 0)))
         rs.AddRecord(DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, Blob(PointAt(0, 0)))
-        Assert.EndsWith("""properties"":{""f1"":true,""f3"":5,""f7"":2.5,""f8"":""03/01/2024"",""f10"":""a\\b\""c"",""f11"":""<binary>"",""f12"":""memo"",""f13"":""{0A1B}""}}",
+        Assert.EndsWith("""properties"":{""f1"":true,""f3"":5,""f7"":2.5,""f8"":""03/01/2024"",""f10"":""a\\b\""c"",""f11"":""<binary>"",""f12"":""memo\u000d\u000aline"",""f15"":""{0A1B}""}}",
                         Compact(GM2GeoJSON2GM.Record2GeojsonObject(rs, 0, "f32")))
-        Assert.EndsWith("""properties"":{""f1"":null,""f3"":null,""f7"":null,""f8"":null,""f10"":null,""f11"":null,""f12"":null,""f13"":null}}",
+        Assert.EndsWith("""properties"":{""f1"":null,""f3"":null,""f7"":null,""f8"":null,""f10"":null,""f11"":null,""f12"":null,""f15"":null}}",
                         Compact(GM2GeoJSON2GM.Record2GeojsonObject(rs, 1, "f32")))
     End Sub
 

@@ -47,6 +47,7 @@ Friend Class frmGM2GeoJSON
                             Finally
                                 ' The form closes after any attempt to write, whether it succeeded
                                 ' or failed; cancelling the save dialog leaves it open.
+                                If Not IsNothing(fStreamOut) Then fStreamOut.Close()
                                 Me.Close()
                             End Try
                         End If
@@ -105,6 +106,7 @@ Friend Class frmGM2GeoJSON
                                 objGMApp.EndWaitCursor()
                                 MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
                             Finally
+                                If Not IsNothing(fStreamOut) Then fStreamOut.Close()
                                 Me.Close()
                             End Try
                         End If
@@ -133,6 +135,7 @@ Friend Class frmGM2GeoJSON
                                     objGMApp.EndWaitCursor()
                                     MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
                                 Finally
+                                    If Not IsNothing(fStreamOut) Then fStreamOut.Close()
                                     Me.Close()
                                 End Try
                             End If

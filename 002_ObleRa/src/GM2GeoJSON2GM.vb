@@ -291,15 +291,15 @@ Public Module GM2GeoJSON2GM
                 'A BoundaryGeometry consists of 1 exterior shell and 0 to x holes, which are both polygons
                 strReturnValue = SimpleGeometry2Geojson(GeometryObject.Exterior(), NumDigitsAfterDecimal, IncludeZ) & ", "
                 '
-                For i = 1 To GeometryObject.Holes.Count - 1
+                For i = 1 To GeometryObject.Holes.Count
                     ' Holes follow the exterior shell as further rings of the same polygon.
                     strReturnValue = strReturnValue & _
                                      SimpleGeometry2Geojson(GeometryObject.Holes.Item(i), NumDigitsAfterDecimal, IncludeZ) & _
                                      ", "
                 Next i
                 '
-                SimpleGeometry2Geojson = strReturnValue & _
-                                         SimpleGeometry2Geojson(GeometryObject.Holes.Item(GeometryObject.Holes.Count), NumDigitsAfterDecimal, IncludeZ)
+                ' The ", " after the last ring is dropped.
+                SimpleGeometry2Geojson = Left(strReturnValue, Len(strReturnValue) - 2)
                 '
             Case Else
                 '
@@ -319,9 +319,9 @@ Public Module GM2GeoJSON2GM
             ' strFormat has one zero per requested decimal, for example "0.000" for 3, so 12.3456
             ' is written as 12.346. A count of 0 gives "0", which rounds to whole numbers. At most
             ' 27 decimals are available.
-            Point2Geojson = Format(GMPoint.X, strFormat) & ", " & Format(GMPoint.Y, strFormat) & ", " & Format(GMPoint.Z, strFormat)
+            Point2Geojson = GMPoint.X.ToString(strFormat, Globalization.CultureInfo.InvariantCulture) & ", " & GMPoint.Y.ToString(strFormat, Globalization.CultureInfo.InvariantCulture) & ", " & GMPoint.Z.ToString(strFormat, Globalization.CultureInfo.InvariantCulture)
         Else
-            Point2Geojson = Format(GMPoint.X, strFormat) & ", " & Format(GMPoint.Y, strFormat)
+            Point2Geojson = GMPoint.X.ToString(strFormat, Globalization.CultureInfo.InvariantCulture) & ", " & GMPoint.Y.ToString(strFormat, Globalization.CultureInfo.InvariantCulture)
         End If
         '
     End Function
@@ -397,9 +397,9 @@ Public Module GM2GeoJSON2GM
                         'no value
                         RecordAttributes2GeojsonProperties = RecordAttributes2GeojsonProperties & "null," & vbCrLf
                     Else
-                        ' Numbers are written unquoted.
+                        ' Numbers are written unquoted, with a decimal point whatever the culture.
                         RecordAttributes2GeojsonProperties = RecordAttributes2GeojsonProperties & _
-                                                             TempFld.Value & "," & _
+                                                             Convert.ToString(TempFld.Value, Globalization.CultureInfo.InvariantCulture) & "," & _
                                                              vbCrLf
                     End If
                     '
@@ -437,12 +437,14 @@ Public Module GM2GeoJSON2GM
                         ' order, the backslash put in front of each quote would be doubled too,
                         ' and the quote would end the string. For example a"b becomes a\"b.
                         strValue = Replace(strValue, """", "\""")
+                        ' Control characters such as line breaks are written as \u escapes.
+                        strValue = System.Text.RegularExpressions.Regex.Replace(strValue, "[\x00-\x1F]", Function(m) "\u" & AscW(m.Value).ToString("x4"))
                         '
                         RecordAttributes2GeojsonProperties = RecordAttributes2GeojsonProperties & _
                                                              """" & strValue & """," & _
                                                              vbCrLf
                     End If
-                Case 13 'dbGUID
+                Case 15 'dbGUID
                     RecordAttributes2GeojsonProperties = RecordAttributes2GeojsonProperties & _
                                                          InitializeProperty(TempFld.Name)
                     '
@@ -603,12 +605,13 @@ Public Module GM2GeoJSON2GM
     Private Function GetGeojsonTypeAndCleanGeojsonData(ByVal GeojsonString As String, ByRef outGeojsonData As String) As Object
         'Returns the GeoJSON geometry type and leaves only the coordinates (or the geometries) in outGeojsonData
         outGeojsonData = GeojsonString.Trim().ToLower()
-        ' Spaces, tabs and CR+LF pairs are removed so that the fixed offsets and the "],[" style
-        ' patterns used later match whatever the formatting. The text is lower-cased above, which
-        ' is why every type name is compared in lower case.
+        ' Spaces, tabs, CR+LF pairs and lone line feeds are removed so that the fixed offsets and
+        ' the "],[" style patterns used later match whatever the formatting. The text is lower-cased
+        ' above, which is why every type name is compared in lower case.
         outGeojsonData = Replace(outGeojsonData, " ", "")
         outGeojsonData = Replace(outGeojsonData, vbTab, "")
         outGeojsonData = Replace(outGeojsonData, vbCrLf, "")
+        outGeojsonData = Replace(outGeojsonData, vbLf, "")
         '
         'remove the bounding boxes
         Dim intBboxPos As Integer = 0
@@ -737,11 +740,11 @@ Public Module GM2GeoJSON2GM
     Private Function PointGeometryFromGeojsonCoords(ByVal PointCoords() As String) As Intergraph.GeoMedia.PBasic.point
         '
         Dim oPoint As New Intergraph.GeoMedia.PBasic.point
-        oPoint.X = CDbl(PointCoords(0))
-        oPoint.Y = CDbl(PointCoords(1))
+        oPoint.X = Double.Parse(PointCoords(0), Globalization.CultureInfo.InvariantCulture)
+        oPoint.Y = Double.Parse(PointCoords(1), Globalization.CultureInfo.InvariantCulture)
         ' Z is assigned only when a third coordinate is given.
         If PointCoords.Length > 2 Then
-            oPoint.Z = CDbl(PointCoords(2))
+            oPoint.Z = Double.Parse(PointCoords(2), Globalization.CultureInfo.InvariantCulture)
         End If
         Return oPoint
         '

@@ -72,7 +72,7 @@ Public Module GM2GeoJSON2GM
                 Select Case oGeometryCollType
                     Case GeometryType.Point
                         strGJSOutputString = strGJSOutputString & _
-                                                "  ""type"": ""Multi" & CType(oGeometryCollType, GeometryType).ToString & """," & vbCrLf & _
+                                                "  ""type"": ""Multi" & oGeometryCollType.ToString & """," & vbCrLf & _
                                                 "  ""coordinates"": [ "
                         ' Collection items are 1-based. The last item is appended after the loop
                         ' so that no comma follows it.
@@ -83,7 +83,7 @@ Public Module GM2GeoJSON2GM
                         '
                     Case GeometryType.LineString
                         strGJSOutputString = strGJSOutputString & _
-                                                "  ""type"": ""Multi" & CType(oGeometryCollType, GeometryType).ToString & """," & vbCrLf & _
+                                                "  ""type"": ""Multi" & oGeometryCollType.ToString & """," & vbCrLf & _
                                                 "  ""coordinates"": [ "
                         For i = 1 To oGC.Count - 1
                             strGJSOutputString = strGJSOutputString & "[" & SimpleGeometry2Geojson(oGC.Item(i), NumDigitsAfterDecimal, IncludeZ) & "], "
@@ -92,7 +92,7 @@ Public Module GM2GeoJSON2GM
                         '
                     Case GeometryType.Polygon
                         strGJSOutputString = strGJSOutputString & _
-                                                "  ""type"": ""Multi" & CType(oGeometryCollType, GeometryType).ToString & """," & vbCrLf & _
+                                                "  ""type"": ""Multi" & oGeometryCollType.ToString & """," & vbCrLf & _
                                                 "  ""coordinates"": [ "
                         For i = 1 To oGC.Count - 1
                             strGJSOutputString = strGJSOutputString & "[" & SimpleGeometry2Geojson(oGC.Item(i), NumDigitsAfterDecimal, IncludeZ) & "], "
@@ -189,7 +189,7 @@ Public Module GM2GeoJSON2GM
             Recordset.MoveFirst()
             '
             Do While Not Recordset.EOF
-                strTemp = strTemp & "" & _
+                strTemp = strTemp & _
                           Record2GeojsonObject(Recordset, GeometryFieldName, NumDigitsAfterDecimal, IncludeZ) & "," & _
                           vbCrLf
                 ' The loop leaves the recordset at EOF.

@@ -36,7 +36,7 @@ Friend Class frmGM2GeoJSON
                                         rs = .InputRecordset
                                     End If
                                 End With
-                                fStreamOut.Write(GM2GeoJSON2GM.Recordset2GeojsonObject(rs, outSelLegEntry.GeometryFieldName, CInt(txtNumDigitsAfterDecimal.Text), chkIncludeZCoord.Checked))
+                                fStreamOut.Write(GM2GeoJSON2GM.Recordset2GeojsonObject(rs, outSelLegEntry.GeometryFieldName, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
                                 fStreamOut.Close()
                                 fStreamOut = Nothing
                                 objGMApp.EndWaitCursor()
@@ -174,11 +174,7 @@ Friend Class frmGM2GeoJSON
                         outSelectedLegEntry = Nothing
                         Return True
                     Else
-                        If .Type = "RecordLegendEntry" Or .Type = "RasterLegendEntry" Or .Type = "RangeLegendEntry" Or .Type = "UniqueValueLegendEntry" Then
-                            outSelectedLegEntry = LegEntries.Item(i)
-                        Else
-                            outSelectedLegEntry = LegEntries.Item(i)
-                        End If
+                        outSelectedLegEntry = LegEntries.Item(i)
                         Try
                             .LoadData() 'need to load the data so the geom field name is avail for recordsets
                             If .DisplayEntries.Count > 0 Then

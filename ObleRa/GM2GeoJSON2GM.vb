@@ -103,21 +103,21 @@ Public Module GM2GeoJSON2GM
                         strGJSOutputString = strGJSOutputString & _
                                                 "  ""type"": ""GeometryCollection""," & vbCrLf & _
                                                 "  ""geometries"": [ " & vbCrLf
-                        Dim oGM As Object = Nothing
+                        Dim oMemberBLOB As Object = Nothing
                         '
                         For i = 1 To oGC.Count - 1
                             ' Each member of a mixed collection is turned back into a storage BLOB
                             ' and passed through Geometry2GeojsonObject, so it is written as a
-                            ' complete object with its own type and coordinates. oGM is reused as
-                            ' the output argument for every member.
-                            oGSS.GeometryToStorage(oGC.Item(i), oGM)
+                            ' complete object with its own type and coordinates. oMemberBLOB is
+                            ' reused as the output argument for every member.
+                            oGSS.GeometryToStorage(oGC.Item(i), oMemberBLOB)
                             '
-                            strGJSOutputString = strGJSOutputString & Geometry2GeojsonObject(oGM, NumDigitsAfterDecimal, IncludeZ) & "," & vbCrLf
+                            strGJSOutputString = strGJSOutputString & Geometry2GeojsonObject(oMemberBLOB, NumDigitsAfterDecimal, IncludeZ) & "," & vbCrLf
                         Next
                         '
-                        oGSS.GeometryToStorage(oGC.Item(oGC.Count), oGM)
+                        oGSS.GeometryToStorage(oGC.Item(oGC.Count), oMemberBLOB)
                         '
-                        strGJSOutputString = strGJSOutputString & Geometry2GeojsonObject(oGM, NumDigitsAfterDecimal, IncludeZ) & " ]" & vbCrLf
+                        strGJSOutputString = strGJSOutputString & Geometry2GeojsonObject(oMemberBLOB, NumDigitsAfterDecimal, IncludeZ) & " ]" & vbCrLf
                         '
                 End Select
                 '

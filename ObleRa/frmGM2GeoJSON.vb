@@ -80,9 +80,9 @@ Friend Class frmGM2GeoJSON
             If mapViewSelFeats.Count = 1 Then
                 For Each objSelFeature As Object In mapViewSelFeats
                     Dim rs1 As Object = objSelFeature.Recordset
-                    Dim varGeomFieldName As String = objSelFeature.GeometryFieldName
-                    Dim varSelectionType As String = objSelFeature.Type
-                    If varSelectionType = "GeometryObject" Then
+                    Dim strGeomFieldName As String = objSelFeature.GeometryFieldName
+                    Dim strSelectionType As String = objSelFeature.Type
+                    If strSelectionType = "GeometryObject" Then
                         ' The wait cursor is dropped while the save dialog is shown and restored
                         ' once a file is chosen.
                         objGMApp.EndWaitCursor()
@@ -91,12 +91,12 @@ Friend Class frmGM2GeoJSON
                             objGMApp.BeginWaitCursor()
                             Try
                                 If rdSelectedFeature.Checked = True Then
-                                    fStreamOut.Write(GM2GeoJSON2GM.Record2GeojsonObject(rs1, objSelFeature.Bookmark, varGeomFieldName, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
+                                    fStreamOut.Write(GM2GeoJSON2GM.Record2GeojsonObject(rs1, objSelFeature.Bookmark, strGeomFieldName, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
                                 Else
                                     ' Positions the recordset on the selected feature so GFields
                                     ' returns that feature's geometry.
                                     rs1.Bookmark = objSelFeature.Bookmark
-                                    fStreamOut.Write(GM2GeoJSON2GM.Geometry2GeojsonObject(rs1.GFields(varGeomFieldName).Value, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
+                                    fStreamOut.Write(GM2GeoJSON2GM.Geometry2GeojsonObject(rs1.GFields(strGeomFieldName).Value, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
                                 End If
                                 fStreamOut.Close()
                                 fStreamOut = Nothing
@@ -110,7 +110,7 @@ Friend Class frmGM2GeoJSON
                                 Me.Close()
                             End Try
                         End If
-                    ElseIf varSelectionType = "RecordsetObject" Then
+                    ElseIf strSelectionType = "RecordsetObject" Then
                         objGMApp.BeginWaitCursor()
                         ' Walking to the last record and back before reading RecordCount leaves
                         ' the cursor on the first record, which the export below reads.
@@ -123,9 +123,9 @@ Friend Class frmGM2GeoJSON
                                 objGMApp.BeginWaitCursor()
                                 Try
                                     If rdSelectedFeature.Checked = True Then
-                                        fStreamOut.Write(GM2GeoJSON2GM.Record2GeojsonObject(rs1, rs1.Bookmark, varGeomFieldName, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
+                                        fStreamOut.Write(GM2GeoJSON2GM.Record2GeojsonObject(rs1, rs1.Bookmark, strGeomFieldName, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
                                     Else
-                                        fStreamOut.Write(GM2GeoJSON2GM.Geometry2GeojsonObject(rs1.GFields(varGeomFieldName).Value, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
+                                        fStreamOut.Write(GM2GeoJSON2GM.Geometry2GeojsonObject(rs1.GFields(strGeomFieldName).Value, intNumDigitsAfterDecimal, chkIncludeZCoord.Checked))
                                     End If
                                     fStreamOut.Close()
                                     fStreamOut = Nothing

@@ -9,7 +9,7 @@ Namespace Intergraph.GeoMedia.GeoMedia
         Public ReadOnly Property GFields As New GFields
 
         ''' <summary>Field Type codes: 1 Boolean, 2-7 numbers, 8 date, 10 text, 11 binary, 12 memo,
-        ''' 13 GUID, 32 and 33 geometry.</summary>
+        ''' 15 GUID, 32 and 33 geometry.</summary>
         Public Sub AddField(ByVal Name As String, ByVal FieldType As Integer)
             GFields.Add(New GField(Me, GFields.Count, Name, FieldType))
         End Sub
